@@ -39,6 +39,17 @@ Public Class ProgramTests
         Return If(IO.File.Exists(file), IO.File.ReadAllLines(file), New String() {})
     End Function
 
+    ''' <summary>Sets up a running service of the stand-in in stubs/ on the given computer.</summary>
+    Private Sub Service(computer As String, name As String)
+        Directory.CreateDirectory(Path.Combine(folder, "services", computer))
+        IO.File.WriteAllText(Path.Combine(folder, "services", computer, name), "Running" & vbLf)
+    End Sub
+
+    Private Function History(computer As String, name As String) As String()
+        Dim file As String = Path.Combine(folder, "services", computer, name)
+        Return If(IO.File.Exists(file), IO.File.ReadAllLines(file), New String() {})
+    End Function
+
     Private Shared Sub WaitUntil(condition As Func(Of Boolean))
         Dim deadline As DateTime = DateTime.UtcNow.AddSeconds(60)
         While Not condition() AndAlso DateTime.UtcNow < deadline
@@ -55,16 +66,38 @@ Public Class ProgramTests
     <Fact>
     Public Sub RestartsLocalServerWhenATermTurnsUpInTheLastLines()
         Dim logFile As String = Log("server.log", "Start", "Verbindung verloren: error 42", "Ende")
+        Service(Environment.MachineName, "DienstA")
+        Service(Environment.MachineName, "DienstB")
         Start($"[Global]
 LogCheckInterval=500
 [Server:localhost]
 LogFilePath_1={logFile}
 NumberOfLines_1=2
 SearchTerms_1=Timeout, ERROR
+ServicesToRestart=DienstA, Fehlt, DienstB
 Programmstart={Script("start.sh")}")
 
-        WaitUntil(Function() Marks().Length > 0 AndAlso Not IO.File.Exists(logFile))
+        WaitUntil(Function() History(Environment.MachineName, "DienstB").Length = 3)
         Assert.Equal({"start.sh"}, Marks())
         Assert.False(IO.File.Exists(logFile))
+        Assert.Equal({"Running", "Stopped", "Running"}, History(Environment.MachineName, "DienstA"))
+        Assert.Equal({"Running", "Stopped", "Running"}, History(Environment.MachineName, "DienstB"))
+        ' A service that does not exist is only logged.
+        Assert.Empty(History(Environment.MachineName, "Fehlt"))
+    End Sub
+
+    <Fact>
+    Public Sub RestartsRemoteServerThroughWmi()
+        Service("fileserver01", "DienstA")
+        Start($"[Global]
+LogCheckInterval=500
+[Server:fileserver01]
+LogFilePath_1={Log("remote.log", "FATAL: kein Speicher")}
+NumberOfLines_1=5
+SearchTerms_1=fatal
+ServicesToRestart=DienstA")
+
+        WaitUntil(Function() History("fileserver01", "DienstA").Length = 3)
+        Assert.Equal({"Running", "Stopped", "Running"}, History("fileserver01", "DienstA"))
     End Sub
 End Class
