@@ -131,10 +131,9 @@ Public Class Form1
                             ' Allgemeine Einstellung (falls vorhanden)
                             Dim parts As String() = line.Split(New Char() {"="c}, 2)
                             If parts.Length = 2 Then
-                                ' On a failed parse TryParse writes 0 into LogCheckInterval,
-                                ' replacing the 5000 default. LogCheckTimer.Interval requires a
-                                ' value above zero.
-                                Integer.TryParse(parts(1).Trim(), LogCheckInterval)
+                                ' A value that does not parse leaves the 5000 default.
+                                Dim interval As Integer
+                                If Integer.TryParse(parts(1).Trim(), interval) Then LogCheckInterval = interval
                             End If
                         End If
                     End If
@@ -176,6 +175,7 @@ Public Class Form1
             For Each serverEntry In ServerConfigurations
                 Dim serverKey As String = serverEntry.Key ' Schlüssel des Servers
                 Dim server As ServerConfig = serverEntry.Value
+                Dim neugestartet As Boolean = False
 
                 ' Überprüfungsmeldung mit Servernamen am Anfang
                 If CheckBox_log.Checked Then LogMessage($"[{Now}] Überprüfe Server: [Server:{serverKey}]")
@@ -261,13 +261,15 @@ Public Class Form1
                                 PerformServiceAction(server.ServicesToRestart, server.ServerName, "Start")
 
                                 arbeitet = False
-                                ' This leaves only the search-term loop. The remaining lines are
-                                ' still searched, so a further match in the same pass triggers
-                                ' another full stop/delete/start cycle.
+                                ' One match restarts the server once in this pass: the loops over
+                                ' its search terms, lines and log files end here.
+                                neugestartet = True
                                 Exit For
                             End If
                         Next
+                        If neugestartet Then Exit For
                     Next
+                    If neugestartet Then Exit For
                 Next
             Next
             Label_ueberpruefungen.Text = ueberpruefungen
@@ -337,8 +339,8 @@ Public Class Form1
     Private Sub PerformServiceAction(serviceNames As List(Of String), serverName As String, action As String)
         ' Austausch von Stop und Start
 
-        'zählen
-        diensteneustart += 1
+        'zählen (ein Neustart ruft Stop und Start auf und zählt einmal)
+        If action.ToLower() = "start" Then diensteneustart += 1
 
         ' A section name that is empty, "localhost" or this machine's name (case-insensitive) uses
         ' ServiceController. Any other name goes through WMI.

@@ -51,7 +51,7 @@ Public Class ProgramTests
     End Function
 
     Private Shared Sub WaitUntil(condition As Func(Of Boolean))
-        Dim deadline As DateTime = DateTime.UtcNow.AddSeconds(60)
+        Dim deadline As DateTime = DateTime.UtcNow.AddSeconds(30)
         While Not condition() AndAlso DateTime.UtcNow < deadline
             Thread.Sleep(100)
         End While
@@ -99,5 +99,47 @@ ServicesToRestart=DienstA")
 
         WaitUntil(Function() History("fileserver01", "DienstA").Length = 3)
         Assert.Equal({"Running", "Stopped", "Running"}, History("fileserver01", "DienstA"))
+    End Sub
+
+    <Fact>
+    Public Sub EachPassSearchesOnlyTheLastLinesAndRestartsAServerOnce()
+        Service(Environment.MachineName, "DienstA")
+        Start($"[Global]
+LogCheckInterval=500
+[Server:localhost]
+LogFilePath_1={Log("server.log", "error 1", "error 2", "error 3")}
+NumberOfLines_1=3
+SearchTerms_1=error
+ServicesToRestart=DienstA
+Programmstart={Script("start.sh")}
+[Server:]
+LogFilePath_1={Log("alt.log", "error", "ok", "ok")}
+NumberOfLines_1=2
+SearchTerms_1=error
+Programmstart={Script("alt.sh")}
+[Server:{Environment.MachineName}]
+LogFilePath_1={Log("ende.log", "error")}
+NumberOfLines_1=1
+SearchTerms_1=error
+Programmstart={Script("ende.sh")}")
+
+        ' The servers are checked in the order of their sections, so ende.sh ends the first pass.
+        WaitUntil(Function() Marks().Contains("ende.sh"))
+        Assert.Equal({"start.sh", "ende.sh"}, Marks())
+        Assert.Equal({"Running", "Stopped", "Running"}, History(Environment.MachineName, "DienstA"))
+    End Sub
+
+    <Fact>
+    Public Sub UnparsableIntervalKeepsTheDefault()
+        Start($"[Global]
+LogCheckInterval=abc
+[Server:localhost]
+LogFilePath_1={Log("server.log", "error")}
+NumberOfLines_1=1
+SearchTerms_1=error
+Programmstart={Script("start.sh")}")
+
+        WaitUntil(Function() Marks().Length > 0)
+        Assert.Equal({"start.sh"}, Marks())
     End Sub
 End Class
