@@ -34,19 +34,15 @@ Public Class ProgramTests
         Return file
     End Function
 
-    Private Function Marks() As String()
-        Dim file As String = Path.Combine(folder, "marks")
-        Return If(IO.File.Exists(file), IO.File.ReadAllLines(file), New String() {})
-    End Function
-
     ''' <summary>Sets up a running service of the stand-in in stubs/ on the given computer.</summary>
     Private Sub Service(computer As String, name As String)
         Directory.CreateDirectory(Path.Combine(folder, "services", computer))
         IO.File.WriteAllText(Path.Combine(folder, "services", computer, name), "Running" & vbLf)
     End Sub
 
-    Private Function History(computer As String, name As String) As String()
-        Dim file As String = Path.Combine(folder, "services", computer, name)
+    ''' <summary>The lines of a file in the program's folder; none where there is no file.</summary>
+    Private Function Lines(ParamArray parts As String()) As String()
+        Dim file As String = Path.Combine({folder}.Concat(parts).ToArray())
         Return If(IO.File.Exists(file), IO.File.ReadAllLines(file), New String() {})
     End Function
 
@@ -77,13 +73,13 @@ SearchTerms_1=Timeout, ERROR
 ServicesToRestart=DienstA, Fehlt, DienstB
 Programmstart={Script("start.sh")}")
 
-        WaitUntil(Function() History(Environment.MachineName, "DienstB").Length = 3)
-        Assert.Equal({"start.sh"}, Marks())
+        WaitUntil(Function() Lines("services", Environment.MachineName, "DienstB").Length = 3)
+        Assert.Equal({"start.sh"}, Lines("marks"))
         Assert.False(IO.File.Exists(logFile))
-        Assert.Equal({"Running", "Stopped", "Running"}, History(Environment.MachineName, "DienstA"))
-        Assert.Equal({"Running", "Stopped", "Running"}, History(Environment.MachineName, "DienstB"))
+        Assert.Equal({"Running", "Stopped", "Running"}, Lines("services", Environment.MachineName, "DienstA"))
+        Assert.Equal({"Running", "Stopped", "Running"}, Lines("services", Environment.MachineName, "DienstB"))
         ' A service that does not exist is only logged.
-        Assert.Empty(History(Environment.MachineName, "Fehlt"))
+        Assert.Empty(Lines("services", Environment.MachineName, "Fehlt"))
     End Sub
 
     <Fact>
@@ -97,8 +93,8 @@ NumberOfLines_1=5
 SearchTerms_1=fatal
 ServicesToRestart=DienstA")
 
-        WaitUntil(Function() History("fileserver01", "DienstA").Length = 3)
-        Assert.Equal({"Running", "Stopped", "Running"}, History("fileserver01", "DienstA"))
+        WaitUntil(Function() Lines("services", "fileserver01", "DienstA").Length = 3)
+        Assert.Equal({"Running", "Stopped", "Running"}, Lines("services", "fileserver01", "DienstA"))
     End Sub
 
     <Fact>
@@ -124,9 +120,9 @@ SearchTerms_1=error
 Programmstart={Script("ende.sh")}")
 
         ' The servers are checked in the order of their sections, so ende.sh ends the first pass.
-        WaitUntil(Function() Marks().Contains("ende.sh"))
-        Assert.Equal({"start.sh", "ende.sh"}, Marks())
-        Assert.Equal({"Running", "Stopped", "Running"}, History(Environment.MachineName, "DienstA"))
+        WaitUntil(Function() Lines("marks").Contains("ende.sh"))
+        Assert.Equal({"start.sh", "ende.sh"}, Lines("marks"))
+        Assert.Equal({"Running", "Stopped", "Running"}, Lines("services", Environment.MachineName, "DienstA"))
     End Sub
 
     <Fact>
@@ -139,7 +135,7 @@ NumberOfLines_1=1
 SearchTerms_1=error
 Programmstart={Script("start.sh")}")
 
-        WaitUntil(Function() Marks().Length > 0)
-        Assert.Equal({"start.sh"}, Marks())
+        WaitUntil(Function() Lines("marks").Length > 0)
+        Assert.Equal({"start.sh"}, Lines("marks"))
     End Sub
 End Class
