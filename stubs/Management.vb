@@ -45,7 +45,6 @@ Namespace System.Management
 
         ' Finds the service named in the query's Name = '...' literal, undoing its \ escapes.
         Public Function [Get]() As ManagementObjectCollection
-            scope.Connect()
             Dim found As New List(Of ManagementObject)()
             Dim match As Match = Regex.Match(query.QueryString, "Name\s*=\s*'((?:\\.|[^'\\])*)'", RegexOptions.IgnoreCase)
             If match.Success Then
