@@ -46,9 +46,12 @@ Public Class ProgramTests
         Return If(IO.File.Exists(file), IO.File.ReadAllLines(file), New String() {})
     End Function
 
-    Private Shared Sub WaitUntil(condition As Func(Of Boolean))
+    Private Sub WaitUntil(condition As Func(Of Boolean))
         Dim deadline As DateTime = DateTime.UtcNow.AddSeconds(30)
         While Not condition() AndAlso DateTime.UtcNow < deadline
+            ' Now and then Xvfb refuses a new program its display ("Could not open display") and
+            ' the program ends at once; it is then started again. It never ends by itself otherwise.
+            If program.HasExited Then program = Process.Start(program.StartInfo)
             Thread.Sleep(100)
         End While
     End Sub
