@@ -114,10 +114,9 @@ Public Class Form1
                                     ' Suchbegriffe für die zuletzt hinzugefügte Logdatei des aktuellen Servers
                                     If currentServer.LogConfigurations.Count > 0 Then
                                         ' Terms are split on commas and trimmed. An empty entry,
-                                        ' for example from a trailing comma, becomes "", and
-                                        ' IndexOf finds "" at position 0 in every line, so that
-                                        ' log then matches on every check.
-                                        currentServer.LogConfigurations.Last().SearchTerms.AddRange(configValue.Split(New Char() {","c}).Select(Function(s) s.Trim()))
+                                        ' for example from a trailing comma, is dropped, as
+                                        ' IndexOf would find "" in every line.
+                                        currentServer.LogConfigurations.Last().SearchTerms.AddRange(configValue.Split(New Char() {","c}).Select(Function(s) s.Trim()).Where(Function(s) s <> ""))
                                     End If
                                 ElseIf configKey = "ServicesToRestart" Then
                                     ' Dienste zum Neustart (können auch in der globalen Sektion sein, werden hier aber dem aktuellen Server zugeordnet)

@@ -114,7 +114,7 @@ Programmstart={Script("start.sh")}
 [Server:]
 LogFilePath_1={Log("alt.log", "error", "ok", "ok")}
 NumberOfLines_1=2
-SearchTerms_1=error
+SearchTerms_1=error,
 Programmstart={Script("alt.sh")}
 [Server:{Environment.MachineName}]
 LogFilePath_1={Log("ende.log", "error")}
@@ -123,6 +123,7 @@ SearchTerms_1=error
 Programmstart={Script("ende.sh")}")
 
         ' The servers are checked in the order of their sections, so ende.sh ends the first pass.
+        ' alt.log's last lines hold no term, and the trailing comma adds no empty one.
         WaitUntil(Function() Lines("marks").Contains("ende.sh"))
         Assert.Equal({"start.sh", "ende.sh"}, Lines("marks"))
         Assert.Equal({"Running", "Stopped", "Running"}, Lines("services", Environment.MachineName, "DienstA"))
