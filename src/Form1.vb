@@ -406,10 +406,17 @@ Public Class Form1
                                     Dim result As ManagementBaseObject = svcObject.InvokeMethod("StopService", Nothing, Nothing)
                                     ' A ReturnValue of 0 means success for Win32_Service methods.
                                     If result("ReturnValue").ToString() = "0" Then
-                                        ' StopService returns once the request is accepted. The
-                                        ' fixed 5 s sleep is the only wait before the later Start,
-                                        ' which acts only if State is then "Stopped".
+                                        ' StopService returns once the request is accepted. After
+                                        ' 5 s the wait goes on while State is not yet "Stopped", 30 s
+                                        ' at most as on the local server, as the later Start acts
+                                        ' only on a stopped service.
+                                        Dim deadline As DateTime = Now.AddSeconds(30)
                                         Thread.Sleep(5000)
+                                        svcObject.Get()
+                                        While svcObject("State").ToString().ToLower() <> "stopped" AndAlso Now < deadline
+                                            Thread.Sleep(500)
+                                            svcObject.Get()
+                                        End While
                                         LogMessage($"[{Now}] Dienst '{serviceName}' auf Server '{serverName}' wurde erfolgreich gestoppt.")
                                     Else
                                         LogMessage($"[{Now}] Fehler beim Stoppen des Dienstes '{serviceName}' auf Server '{serverName}'. Rückgabewert: {result("ReturnValue")}")

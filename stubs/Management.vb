@@ -80,6 +80,11 @@ Namespace System.Management
 
         Friend Sub New(statusFile As String)
             Me.statusFile = statusFile
+            [Get]()
+        End Sub
+
+        ' Reads the service's state again.
+        Public Sub [Get]()
             Properties("State") = ReadStatus(statusFile)
         End Sub
 

@@ -96,8 +96,14 @@ NumberOfLines_1=5
 SearchTerms_1=fatal
 ServicesToRestart=DienstA")
 
-        WaitUntil(Function() Lines("services", "fileserver01", "DienstA").Length = 3)
-        Assert.Equal({"Running", "Stopped", "Running"}, Lines("services", "fileserver01", "DienstA"))
+        ' The service takes 7 s to stop: the stop request leaves it "Stop Pending" until then.
+        WaitUntil(Function() Lines("services", "fileserver01", "DienstA").Length = 2)
+        Dim dienst As String = Path.Combine(folder, "services", "fileserver01", "DienstA")
+        IO.File.WriteAllText(dienst, "Running" & vbLf & "Stop Pending" & vbLf)
+        Thread.Sleep(7000)
+        IO.File.AppendAllText(dienst, "Stopped" & vbLf)
+        WaitUntil(Function() Lines("services", "fileserver01", "DienstA").Length = 4)
+        Assert.Equal({"Running", "Stop Pending", "Stopped", "Running"}, Lines("services", "fileserver01", "DienstA"))
     End Sub
 
     <Fact>
