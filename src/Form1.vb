@@ -259,7 +259,6 @@ Public Class Form1
                                 ' Starte die Dienste für den aktuellen Server wieder
                                 PerformServiceAction(server.ServicesToRestart, server.ServerName, "Start")
 
-                                arbeitet = False
                                 ' One match restarts the server once in this pass: the loops over
                                 ' its search terms, lines and log files end here.
                                 neugestartet = True
