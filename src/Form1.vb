@@ -276,8 +276,8 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Returns up to numberOfLines non-empty lines, oldest first. On any error it returns a single
-    ''' message line instead, and the caller searches that line for the terms like log content.
+    ''' Returns up to numberOfLines non-empty lines, oldest first. An error is logged, and no line
+    ''' is returned for it.
     ''' </summary>
     Private Function ReadLastLines(filePath As String, numberOfLines As Integer) As List(Of String)
         Dim lines As New List(Of String)()
@@ -326,10 +326,10 @@ Public Class Form1
             End Using
         Catch ex As FileNotFoundException
             ' Datei nicht gefunden
-            lines.Add($"Datei nicht gefunden: {filePath}")
+            LogMessage($"[{Now}] Datei nicht gefunden: {filePath}")
         Catch ex As Exception
             ' Allgemeine Fehlerbehandlung
-            lines.Add($"[{Now}] Fehler: beim Lesen der Datei: {filePath} - {ex.Message}")
+            LogMessage($"[{Now}] Fehler: beim Lesen der Datei: {filePath} - {ex.Message}")
         End Try
         Return lines
     End Function
