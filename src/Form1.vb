@@ -294,7 +294,7 @@ Public Class Form1
                     ' Lese die Datei rückwärts in Blöcken
                     While currentPosition < fileLength AndAlso linesRead < numberOfLines
                         Dim chunkSize As Long = Math.Min(fileLength - currentPosition, CHUNK_SIZE)
-                        ' Reads the file backwards in 4096-byte chunks. For a 10000-byte file:
+                        ' Reads the file backwards in 4096-byte chunks. For a 10000-byte file without line feeds:
                         ' offset -4096 reads bytes 5904–9999, then -8192 reads 1808–5903, then a
                         ' 1808-byte chunk at -10000 reads 0–1807.
                         fs.Seek(-currentPosition - chunkSize, SeekOrigin.End)
@@ -302,8 +302,12 @@ Public Class Form1
                         ' bytes.
                         Dim bytes(chunkSize - 1) As Byte
                         fs.Read(bytes, 0, chunkSize)
+                        ' Unless the chunk starts the file, the bytes up to its first line feed may
+                        ' end a line that begins before it: they are read again with the next chunk,
+                        ' so lines and characters across the border stay whole.
+                        Dim skip As Integer = If(currentPosition + chunkSize < fileLength, Array.IndexOf(bytes, CByte(10), 0, CInt(chunkSize) - 1) + 1, 0)
 
-                        Dim chunk As String = Encoding.UTF8.GetString(bytes)
+                        Dim chunk As String = Encoding.UTF8.GetString(bytes, skip, chunkSize - skip)
                         Dim rawLines As String() = chunk.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
 
                         ' Füge die gelesenen Zeilen an den Anfang der Liste ein (in umgekehrter Reihenfolge)
@@ -315,7 +319,7 @@ Public Class Form1
                                 linesRead += 1
                             End If
                         Next
-                        currentPosition += chunkSize
+                        currentPosition += chunkSize - skip
                     End While
 
                     ' Stelle sicher, dass wir nicht mehr Zeilen als gefordert zurückgeben
