@@ -444,6 +444,8 @@ Public Class Form1
                     Else
                         LogMessage($"[{Now}] Dienst '{serviceName}' auf Server '{serverName}' nicht gefunden.")
                     End If
+                    services.Dispose()
+                    searcher.Dispose()
                 Catch ex As ManagementException
                     LogMessage($"[{Now}] Fehler bei der WMI-Verbindung oder -Abfrage auf Server '{serverName}': {ex.Message}")
                 Catch ex As Exception

@@ -35,6 +35,8 @@ Namespace System.Management
     End Class
 
     Public Class ManagementObjectSearcher
+        Implements IDisposable
+
         Private ReadOnly scope As ManagementScope
         Private ReadOnly query As ObjectQuery
 
@@ -53,13 +55,20 @@ Namespace System.Management
             End If
             Return New ManagementObjectCollection(found)
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public Class ManagementObjectCollection
         Inherits ReadOnlyCollection(Of ManagementObject)
+        Implements IDisposable
 
         Friend Sub New(items As IList(Of ManagementObject))
             MyBase.New(items)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
