@@ -285,48 +285,46 @@ Public Class Form1
             ' FileShare.ReadWrite allows reading while another process keeps the file open for
             ' writing.
             Using fs As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                Using sr As New StreamReader(fs)
-                    Const CHUNK_SIZE As Integer = 4096 ' 4KB pro Leseeinheit
-                    Dim fileLength As Long = fs.Length
-                    Dim currentPosition As Long = 0
-                    Dim linesRead As Integer = 0
+                Const CHUNK_SIZE As Integer = 4096 ' 4KB pro Leseeinheit
+                Dim fileLength As Long = fs.Length
+                Dim currentPosition As Long = 0
+                Dim linesRead As Integer = 0
 
-                    ' Lese die Datei rückwärts in Blöcken
-                    While currentPosition < fileLength AndAlso linesRead < numberOfLines
-                        Dim chunkSize As Long = Math.Min(fileLength - currentPosition, CHUNK_SIZE)
-                        ' Reads the file backwards in 4096-byte chunks. For a 10000-byte file without line feeds:
-                        ' offset -4096 reads bytes 5904–9999, then -8192 reads 1808–5903, then a
-                        ' 1808-byte chunk at -10000 reads 0–1807.
-                        fs.Seek(-currentPosition - chunkSize, SeekOrigin.End)
-                        ' VB array bounds are upper indexes, hence chunkSize - 1 for chunkSize
-                        ' bytes.
-                        Dim bytes(chunkSize - 1) As Byte
-                        fs.Read(bytes, 0, chunkSize)
-                        ' Unless the chunk starts the file, the bytes up to its first line feed may
-                        ' end a line that begins before it: they are read again with the next chunk,
-                        ' so lines and characters across the border stay whole.
-                        Dim skip As Integer = If(currentPosition + chunkSize < fileLength, Array.IndexOf(bytes, CByte(10), 0, CInt(chunkSize) - 1) + 1, 0)
+                ' Lese die Datei rückwärts in Blöcken
+                While currentPosition < fileLength AndAlso linesRead < numberOfLines
+                    Dim chunkSize As Long = Math.Min(fileLength - currentPosition, CHUNK_SIZE)
+                    ' Reads the file backwards in 4096-byte chunks. For a 10000-byte file without line feeds:
+                    ' offset -4096 reads bytes 5904–9999, then -8192 reads 1808–5903, then a
+                    ' 1808-byte chunk at -10000 reads 0–1807.
+                    fs.Seek(-currentPosition - chunkSize, SeekOrigin.End)
+                    ' VB array bounds are upper indexes, hence chunkSize - 1 for chunkSize
+                    ' bytes.
+                    Dim bytes(chunkSize - 1) As Byte
+                    fs.Read(bytes, 0, chunkSize)
+                    ' Unless the chunk starts the file, the bytes up to its first line feed may
+                    ' end a line that begins before it: they are read again with the next chunk,
+                    ' so lines and characters across the border stay whole.
+                    Dim skip As Integer = If(currentPosition + chunkSize < fileLength, Array.IndexOf(bytes, CByte(10), 0, CInt(chunkSize) - 1) + 1, 0)
 
-                        Dim chunk As String = Encoding.UTF8.GetString(bytes, skip, chunkSize - skip)
-                        Dim rawLines As String() = chunk.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
+                    Dim chunk As String = Encoding.UTF8.GetString(bytes, skip, chunkSize - skip)
+                    Dim rawLines As String() = chunk.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
 
-                        ' Füge die gelesenen Zeilen an den Anfang der Liste ein (in umgekehrter Reihenfolge)
-                        For i As Integer = rawLines.Length - 1 To 0 Step -1
-                            ' Empty strings are skipped, so blank lines and the final line break
-                            ' do not count towards numberOfLines.
-                            If Not String.IsNullOrEmpty(rawLines(i)) AndAlso linesRead < numberOfLines Then
-                                lines.Insert(0, rawLines(i))
-                                linesRead += 1
-                            End If
-                        Next
-                        currentPosition += chunkSize - skip
-                    End While
+                    ' Füge die gelesenen Zeilen an den Anfang der Liste ein (in umgekehrter Reihenfolge)
+                    For i As Integer = rawLines.Length - 1 To 0 Step -1
+                        ' Empty strings are skipped, so blank lines and the final line break
+                        ' do not count towards numberOfLines.
+                        If Not String.IsNullOrEmpty(rawLines(i)) AndAlso linesRead < numberOfLines Then
+                            lines.Insert(0, rawLines(i))
+                            linesRead += 1
+                        End If
+                    Next
+                    currentPosition += chunkSize - skip
+                End While
 
-                    ' Stelle sicher, dass wir nicht mehr Zeilen als gefordert zurückgeben
-                    While lines.Count > numberOfLines
-                        lines.RemoveAt(0) ' Entferne die ältesten Zeilen
-                    End While
-                End Using
+                ' Stelle sicher, dass wir nicht mehr Zeilen als gefordert zurückgeben
+                While lines.Count > numberOfLines
+                    lines.RemoveAt(0) ' Entferne die ältesten Zeilen
+                End While
             End Using
         Catch ex As FileNotFoundException
             ' Datei nicht gefunden
